@@ -16,7 +16,7 @@ Imports Telerik.Web.UI.GridExcelBuilder
 Imports POSMySQL.POSControl
 Imports POSMySQL.GlobalFunctions
 
-Partial Class Reposts_MonthlySummaryReportInfo
+Partial Public Class Reposts_MonthlySummaryReportInfo
     Inherits System.Web.UI.Page
 
     Protected WithEvents ScriptManager1 As Global.System.Web.UI.ScriptManager
@@ -475,6 +475,12 @@ Partial Class Reposts_MonthlySummaryReportInfo
             Next
         End If
 
+    End Sub
+
+    Sub ShowData(ByVal dtActionForProduct As DataTable, ByVal dtProduct As DataTable)
+        ' The chosen shop's figures go into dtActionForProduct and the report's rows into dtProduct.
+        ' A month value of 0 gives the whole year.
+        getReport.MonthlySummary(dtActionForProduct, dtProduct, ddlProductLevel.SelectedValue, ddlMonth.SelectedValue, ddlYear.SelectedValue, objCnn)
     End Sub
 
     Sub ShowYear()
