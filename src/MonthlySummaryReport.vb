@@ -39,7 +39,7 @@ Namespace MonthlySummaryReport
 
             AddRow(dtProduct, 0, "", 3, If(month = 0, year.ToString(), New Date(year, month, 1).ToString("MMMM yyyy", CultureInfo.InvariantCulture)), "")
 
-            Dim zones = dtActionForProduct.Rows.Cast(Of DataRow).GroupBy(Function(dr) CInt(dr("ZoneID"))).OrderBy(Function(zone) zone.Key)
+            Dim zones = dtActionForProduct.Rows.Cast(Of DataRow).GroupBy(Function(dr) CInt(dr("ZoneID"))).OrderBy(Function(zone) zone.Key).ToList()
             For f As Integer = 0 To 2
                 Dim figure As String = Figures(f)
                 Dim format As String = If(f = 0, "#,##0.00", "#,##0")
