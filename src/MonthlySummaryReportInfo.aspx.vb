@@ -41,7 +41,7 @@ Partial Public Class Reposts_MonthlySummaryReportInfo
             Session("StaffID") = 1
 
             ' A new page object is created for every request, so the connection is obtained on
-            ' each load, postbacks included, before any handler uses it.
+            ' each load, postbacks included, before any handler uses it, and closed at Page_Unload.
             objCnn = getCnn.EstablishConnection()
             Dim dt As String = DateTimeUtil.CurrentDateTime()
 
@@ -70,6 +70,10 @@ Partial Public Class Reposts_MonthlySummaryReportInfo
         Catch ex As Exception
 
         End Try
+    End Sub
+
+    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
+        objCnn.Close()
     End Sub
 
     Protected Sub RadGridResult_ColumnCreated(ByVal sender As Object, ByVal e As GridColumnCreatedEventArgs) Handles RadGridResult.ColumnCreated

@@ -1,12 +1,13 @@
 ' The page as a browser uses it, through the site that start.sh serves on 127.0.0.1:8080.
 Public Class SiteData
     Public Shared ReadOnly LeapYear As Integer = Enumerable.Range(Now.Year - 1, 4).First(AddressOf Date.IsLeapYear)
+    Public Const Connection As String = "Driver={MariaDB Unicode};Server=localhost;Database=pos;Uid=pos;Pwd=pos;"
 
     ''' <summary>Puts the tests' own shops, zones and bills in the database, in place of any from an
     ''' earlier run. Shop 901 is the one reported on; 902's bill and 901's bill of the year before
     ''' must not count.</summary>
     Public Sub New()
-        Using objCnn As New OdbcConnection("Driver={MariaDB Unicode};Server=localhost;Database=pos;Uid=pos;Pwd=pos;")
+        Using objCnn As New OdbcConnection(Connection)
             objCnn.Open()
             Execute(objCnn, "DELETE FROM OrderTransaction WHERE ShopID IN (?, ?)", 901, 902)
             Execute(objCnn, "DELETE FROM ShopZone WHERE ZoneID IN (?, ?)", 901, 902)
@@ -91,6 +92,19 @@ Public Class PageTests
         Assert.Equal(months, Options("ddlMonth"))
         Assert.Equal(Enumerable.Range(Now.Year - 1, 4).Select(Function(y) If(y = Now.Year, "*", "") & y & ":" & y), Options("ddlYear"))
         Assert.Equal(Now.ToString("MMMM yyyy", Globalization.CultureInfo.InvariantCulture), GridRows(Page)(1))
+    End Sub
+
+    <Fact>
+    Public Sub EachRequestClosesItsConnection()
+        Using objCnn As New OdbcConnection(SiteData.Connection)
+            objCnn.Open()
+            Dim cmd As New OdbcCommand("SELECT COUNT(*) FROM information_schema.PROCESSLIST WHERE USER='pos'", objCnn)
+            For i As Integer = 1 To 5
+                Dim before As Long = cmd.ExecuteScalar()
+                Client.GetStringAsync("").Wait()
+                Assert.InRange(CLng(cmd.ExecuteScalar()), 0L, before)
+            Next
+        End Using
     End Sub
 
     <Fact>
