@@ -68,7 +68,7 @@ Partial Public Class Reposts_MonthlySummaryReportInfo
                 RadGridResult.DataBind()
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 

@@ -25,7 +25,7 @@ Public Class SiteData
         End Using
     End Sub
 
-    Private Shared Sub Execute(objCnn As OdbcConnection, qstr As String, ParamArray values() As Object)
+    Public Shared Sub Execute(objCnn As OdbcConnection, qstr As String, ParamArray values() As Object)
         Dim cmd As New OdbcCommand(qstr, objCnn)
         For Each value In values
             cmd.Parameters.AddWithValue("?", value)
@@ -104,6 +104,21 @@ Public Class PageTests
                 Client.GetStringAsync("").Wait()
                 Assert.InRange(CLng(cmd.ExecuteScalar()), 0L, before)
             Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpeningShowsTheDatabaseError()
+        Using objCnn As New OdbcConnection(SiteData.Connection)
+            objCnn.Open()
+            SiteData.Execute(objCnn, "RENAME TABLE ProductLevel TO ProductLevelAway")
+            Try
+                Dim response = Client.GetAsync("").Result
+                Assert.Equal(HttpStatusCode.InternalServerError, response.StatusCode)
+                Assert.Contains("Table &#39;pos.ProductLevel&#39; doesn&#39;t exist", response.Content.ReadAsStringAsync().Result)
+            Finally
+                SiteData.Execute(objCnn, "RENAME TABLE ProductLevelAway TO ProductLevel")
+            End Try
         End Using
     End Sub
 
