@@ -49,7 +49,7 @@ Partial Public Class Reposts_MonthlySummaryReportInfo
                 ' The lists are filled only on the first request. On postback they keep their
                 ' items through view state, and filling them again would duplicate entries.
                 ShowShop()
-                ShoWMonth()
+                ShowMonth()
                 ShowYear()
 
                 ' This must come after the fills, because SelectedValue has to match an existing
@@ -450,7 +450,7 @@ Partial Public Class Reposts_MonthlySummaryReportInfo
         End If
     End Sub
 
-    Sub ShoWMonth()
+    Sub ShowMonth()
         ' An upper bound of 12 gives 13 entries. The last one, "Over All", has value 0, which the
         ' rest of the page reads as the whole year.
         Dim ListMonth() As String = New String(12) {"January", "February", "March", "April", "May", "June", "July", "August", "September", "October", "November", "December", "Over All"}
