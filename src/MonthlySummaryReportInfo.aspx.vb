@@ -502,19 +502,9 @@ Partial Public Class Reposts_MonthlySummaryReportInfo
         ' width as the other rows.
         If ddlMonth.SelectedValue > 0 Then
 
-            Dim dateTime1 As Date
             ' The last day of the chosen month is the first of the next month minus one day. Month
             ' 2 of a leap year gives 1 March minus one day, so daymonth is 29.
-            dateTime1 = New Date(ddlYear.SelectedValue, ddlMonth.SelectedValue, 1)
-
-            Dim NewDateTime As Date
-            NewDateTime = dateTime1.AddMonths(1)
-
-            Dim Res As Date
-            Res = NewDateTime.AddDays(-1)
-
-            Dim daymonth As Integer
-            daymonth = Res.Day
+            Dim daymonth As Integer = New Date(ddlYear.SelectedValue, ddlMonth.SelectedValue, 1).AddMonths(1).AddDays(-1).Day
 
             Dim dataItem As GridDataItem
 
